@@ -87,9 +87,9 @@ Partial Public Class mFrmH1201MT
                 ' Only this check trims before testing for empty, so a box holding only spaces
                 ' stores 0 here.
                 If txtタグ連番.Text.Trim = vbNullString Then
-                    .mintSNBAN = 0
+                    .mintTGBAN = 0
                 Else
-                    .mintSNBAN = Trim(txtタグ連番.Text)
+                    .mintTGBAN = Trim(txtタグ連番.Text)
                 End If
             End If
             If mbln有効(15) Then                                                      '移動連番

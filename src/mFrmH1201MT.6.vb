@@ -68,9 +68,9 @@ Partial Public Class mFrmH1201MT
                 .mintSNBAN = Trim(txt仕入連番.Text)
             End If
             If txtタグ連番.Text.Trim = "" Then
-                .mintSNBAN = 0
+                .mintTGBAN = 0
             Else
-                .mintSNBAN = Trim(txtタグ連番.Text)
+                .mintTGBAN = Trim(txtタグ連番.Text)
             End If
 
             If txt移動連番.Text = "" Then

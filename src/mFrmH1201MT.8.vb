@@ -125,7 +125,7 @@ Partial Public Class mFrmH1201MT
                             Me.txt郵便番号.TabStop = (.mintTabStop <> 0)                    'TABストップ
                             ' Only the postal code box gets an allowed-character list, and only
                             ' when it is shown. A hidden box keeps whatever list it already had.
-                            Me.txt郵便番号.WelvolorOnlyChar = "0123456789-"
+                            Me.txt郵便番号.NnsOnlyChar = "0123456789-"
                             gobjSystm.mbln有効(intCount) = True
                             mbln有効(intCount) = True
                         End If
@@ -1079,6 +1079,24 @@ Partial Public Class mFrmH1201MT
         '最後のテキスト
         sub最後のテキスト()
 
+    End Sub
+
+    '-------------------------------------------------------------------------------
+    '   機能      : 最後のテキスト設定
+    '   返り値    : なし
+    '   機能説明  : 表示中で入力できる項目のうち TabIndex が最大のものを gintLastNns に
+    '               持つ（そこを抜けると実行キーへフォーカスを移す）
+    '-------------------------------------------------------------------------------
+    Private Sub sub最後のテキスト()
+        Dim intI As Integer
+
+        com.Nns.Nns.gintLastNns = 0
+        For intI = 1 To mintMax_項目
+            If mbln有効(intI) And cntTextBox(intI).Enabled And
+               cntTextBox(intI).TabIndex > com.Nns.Nns.gintLastNns Then
+                com.Nns.Nns.gintLastNns = cntTextBox(intI).TabIndex
+            End If
+        Next
     End Sub
 
 End Class

@@ -1669,7 +1669,7 @@ Partial Class mFrmH1201MT
         Me.txt複数税率.Nnsﾏｲﾅｽ = False
         Me.txt複数税率.Size = New System.Drawing.Size(28, 22)
         Me.txt複数税率.TabIndex = 75
-        Me.txt複数税率.Tag = "32"
+        Me.txt複数税率.Tag = "39"
         Me.txt複数税率.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
         '
         'lbl複数税率

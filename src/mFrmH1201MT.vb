@@ -92,8 +92,8 @@ Partial Public Class mFrmH1201MT
 	''' <summary>
 	''' Looked up once per form instance while fields initialize, before InitializeComponent runs.
 	''' </summary>
-	Private Shift_JIS As Text.Encoding = Text.Encoding.GetEncoding("Shift_JIS")
-	Public mXml画面定義 As XmlData = Nothing
+	Private Shift_JIS As Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
+	Public mXml画面定義 As New XmlData
 
 	''' <summary>
 	''' The XmlSerializer(Type) constructor caches its generated serialization assembly, so creating
@@ -110,7 +110,7 @@ Partial Public Class mFrmH1201MT
 	''' works only because mintMax_項目 is declared and set earlier in this file. If it were declared
 	''' after this line, it would still be 0 here and the array would hold a single slot.
 	''' </summary>
-	Private cntTextBox(mintMax_項目) As WelvolorTextBox.WelvolorTextBox
+	Private cntTextBox(mintMax_項目) As NnsTextBox.NnsTextBox
 	''' <summary>
 	''' An upper bound of 24 gives indexes 0 to 24, so every function key constant below, including
 	''' 13 and 17, fits within it.
