@@ -148,17 +148,19 @@ Namespace cntFkeyPanel
         '-------------------------------------------------------------------------------
         '   機能      : 配置
         '   機能説明  : 上にメッセージ行、その下に 4 個ずつ 3 組のキーを幅いっぱいに並べる
+        '               （画面の自動拡大縮小の後にも並べ直すよう OnLayout で行う）
         '-------------------------------------------------------------------------------
-        Protected Overrides Sub OnResize(ByVal e As EventArgs)
+        Protected Overrides Sub OnLayout(ByVal e As LayoutEventArgs)
             Const intMARGIN As Integer = 8      '左右の余白
             Const intGAP As Integer = 3         'キーの間
             Const intGROUP As Integer = 14      '組の間
             Const intMSG_H As Integer = 26      'メッセージ行の高さ
+            Const intKEY_H As Integer = 44      'キーの高さ
             Dim inti As Integer
             Dim intW As Integer
             Dim intX As Integer
 
-            MyBase.OnResize(e)
+            MyBase.OnLayout(e)
             If mbtnKey(mintKEY_PAGE) Is Nothing Then
                 Exit Sub
             End If
@@ -167,7 +169,7 @@ Namespace cntFkeyPanel
             intW = (Me.ClientSize.Width - intMARGIN * 2 - intGAP * 9 - intGROUP * 2) \ mintKEY_PAGE
             intX = intMARGIN
             For inti = 1 To mintKEY_PAGE
-                mbtnKey(inti).SetBounds(intX, intMSG_H + 4, intW, Me.ClientSize.Height - intMSG_H - 10)
+                mbtnKey(inti).SetBounds(intX, intMSG_H + 4, intW, intKEY_H)
                 intX += intW + If(inti Mod 4 = 0, intGROUP, intGAP)
             Next
         End Sub
