@@ -150,6 +150,22 @@ Namespace frmMASTER_GET
             txtTo.TabIndex = intTab + 3
         End Sub
 
+        Public Shadows Function ShowDialog() As DialogResult
+            '-------------------------------------------------------------------------------
+            '   機能      : 検索画面の表示
+            '   返り値    : DialogResult
+            '   機能説明  : 閉じた時に呼び出し元の入力項目へフォーカスを戻してから返る
+            '               （Mono は戻すのが後になるため、呼び出し元の次項目移動が効かない）
+            '-------------------------------------------------------------------------------
+            Dim frm呼出元 As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f IsNot Me And f.Visible)
+            Dim con項目 As Control = If(frm呼出元 Is Nothing, Nothing, frm呼出元.ActiveControl)
+
+            ShowDialog = MyBase.ShowDialog()
+            If con項目 IsNot Nothing Then
+                con項目.Focus()
+            End If
+        End Function
+
         Private Sub frmMs_Get_VisibleChanged(ByVal sender As Object, ByVal e As EventArgs)
             '-------------------------------------------------------------------------------
             '   機能      : 表示のたびの初期処理

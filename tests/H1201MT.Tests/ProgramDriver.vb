@@ -13,6 +13,7 @@ Public Module ModProgramDriver
 
     Private mblnTestDone As Boolean
     Private mobjError As Exception
+    Private mfrm応答中 As Form                                   '答えを送った画面
 
     '-------------------------------------------------------------------------------
     '   機能      : 起動フォルダのファイルパス
@@ -22,21 +23,26 @@ Public Module ModProgramDriver
     End Function
 
     '-------------------------------------------------------------------------------
+    '   機能      : 初期設定ファイルを置く（src\INI の設定を試験用 DB と会社に向ける）
+    '-------------------------------------------------------------------------------
+    Public Sub subプログラム設定(ByVal strFile As String, ByVal intKaisya As Integer)
+        Dim encSJIS As Text.Encoding = Text.Encoding.GetEncoding("Shift_JIS")
+        Dim strIni As String = File.ReadAllText(fncRepoPath(Path.Combine("src", "INI", "初期設定.xml")), encSJIS)
+        strIni = Text.RegularExpressions.Regex.Replace(strIni, "<Xmlオラクル>.*</Xmlオラクル>", "<Xmlオラクル>" & gstrTestDB & "</Xmlオラクル>")
+        strIni = Text.RegularExpressions.Regex.Replace(strIni, "<Xml会社>.*</Xml会社>", "<Xml会社>" & intKaisya & "</Xml会社>")
+        File.WriteAllText(strFile, strIni, encSJIS)
+    End Sub
+
+    '-------------------------------------------------------------------------------
     '   機能      : プログラム実行
     '   機能説明  : intKaisya の会社で起動し、開始処理の後に actTest を画面に対して行う
     '-------------------------------------------------------------------------------
     Public Sub subプログラム実行(ByVal intKaisya As Integer, ByVal actTest As Action(Of H1201MT.mFrmH1201MT))
-        Dim strIni As String
-        Dim encSJIS As Text.Encoding = Text.Encoding.GetEncoding("Shift_JIS")
         Dim tmr As New Timer With {.Interval = 100}
         Dim datLimit As Date = Now.AddSeconds(60)
 
-        '初期設定を試験用 DB と会社に向ける
         Directory.CreateDirectory(Path.GetDirectoryName(fnc起動パス("x")))
-        strIni = File.ReadAllText(fncRepoPath(Path.Combine("src", "INI", "初期設定.xml")), encSJIS)
-        strIni = Text.RegularExpressions.Regex.Replace(strIni, "<Xmlオラクル>.*</Xmlオラクル>", "<Xmlオラクル>" & gstrTestDB & "</Xmlオラクル>")
-        strIni = Text.RegularExpressions.Regex.Replace(strIni, "<Xml会社>.*</Xml会社>", "<Xml会社>" & intKaisya & "</Xml会社>")
-        File.WriteAllText(fnc起動パス("初期設定.xml"), strIni, encSJIS)
+        subプログラム設定(fnc起動パス("初期設定.xml"), intKaisya)
 
         glstMessage.Clear()
         mblnTestDone = False
@@ -49,8 +55,15 @@ Public Module ModProgramDriver
                 Dim frmMain As H1201MT.mFrmH1201MT = Application.OpenForms.OfType(Of H1201MT.mFrmH1201MT).FirstOrDefault()
                 Dim frmModal As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f IsNot frmMain And f.Visible And f.Modal)
                 If frmModal IsNot Nothing Then
-                    If frmModal.Tag Is Nothing Then
-                        frmModal.Tag = "応答中"
+                    If frmModal IsNot mfrm応答中 Then
+                        '同じ画面がもう一度開いた時にも答えるよう、閉じたら印を消す
+                        mfrm応答中 = frmModal
+                        Dim hdl As EventHandler = Nothing
+                        hdl = Sub()
+                                  RemoveHandler frmModal.VisibleChanged, hdl
+                                  mfrm応答中 = Nothing
+                              End Sub
+                        AddHandler frmModal.VisibleChanged, hdl
                         frmModal.BeginInvoke(New Action(
                             Sub()
                                 Try

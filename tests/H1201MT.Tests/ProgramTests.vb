@@ -190,4 +190,103 @@ Public Class ProgramTests
             End Sub)
     End Sub
 
+    'パスワード画面へ番号を入れて OK する答え
+    Private Function fncパスワード(ByVal strPassWord As String) As Action(Of Form)
+        Return Sub(frm As Form)
+                   fnc子コントロール(Of TextBox)(frm).First().Text = strPassWord
+                   DirectCast(frm, frmMASTER_GET.frmPassWord).subOK処理()
+               End Sub
+    End Function
+
+    '検索画面で一覧の行を選ぶ答え（行は一覧の何行目か、-1 は戻る）
+    Private Function fnc検索選択(ByVal intRow As Integer) As Action(Of Form)
+        Return Sub(frm As Form)
+                   Dim frmGet = DirectCast(frm, frmMASTER_GET.frmMs_Get)
+                   If intRow < 0 Then frmGet.sub戻る処理() Else frmGet.sub選択処理(intRow)
+               End Sub
+    End Function
+
+    <Fact>
+    Public Sub 削除_スーパーパスワードが合う時だけ削除する()
+        gqueAnswer.Enqueue(fncパスワード("1111"))
+        gqueAnswer.Enqueue(fncボタン(DialogResult.OK))
+        gqueAnswer.Enqueue(fncパスワード("9999"))
+
+        subプログラム実行(1,
+            Sub(frm)
+                fncFP(frm).cntFkey_Down_Chk(8)
+                Assert.Equal("削除", fnc処理区分(frm))
+                fnc実行(frm, "fnc削除処理")
+                Assert.Equal({"パスワードが違います。処理を終了します。"}, glstMessage)
+                Assert.Equal(1L, fncScalar(mcnn, "select count(*) from systm where kaisya = 1"))
+                fnc実行(frm, "fnc削除処理")
+            End Sub)
+
+        Assert.Equal(0L, fncScalar(mcnn, "select count(*) from systm where kaisya = 1"))
+    End Sub
+
+    <Fact>
+    Public Sub 担当者_一覧から選びパスワードが合えば担当者を替える()
+        gqueAnswer.Enqueue(fnc検索選択(1))                 '佐藤 花子（パスワード 1234）
+        gqueAnswer.Enqueue(fncパスワード("1"))
+        gqueAnswer.Enqueue(fncボタン(DialogResult.OK))      'パスワードが違います → 一覧へ戻る
+        gqueAnswer.Enqueue(fnc検索選択(-1))
+        gqueAnswer.Enqueue(fnc検索選択(1))
+        gqueAnswer.Enqueue(fncパスワード("1234"))
+
+        subプログラム実行(1,
+            Sub(frm)
+                Dim fp = fncFP(frm)
+                fp.cntsubFP_Disp(2)                        'Shift を押した頁で F1 = 担当者
+                fp.cntFkey_Down_Chk(1)
+                Assert.Equal({"パスワードが違います。担当者入力できません"}, glstMessage)
+                Assert.Equal(1L, H1201MT.ModH1201MT_Main.glngIni担当者)
+                fp.cntsubFP_Disp(2)
+                fp.cntFkey_Down_Chk(1)
+                Assert.Equal("2", fncHP(frm).mcntHP_NAME(8))
+                Assert.Equal("佐藤 花子", fncHP(frm).mcntHP_NAME(9))
+                Assert.Equal(5, H1201MT.ModH1201MT_Main.gintIni担当Level)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub 郵便番号_HOMEで一覧から選ぶと番号と住所が入る()
+        '一覧が開く時に空の郵便番号を抜けるので、まず未登録のメッセージが出る
+        gqueAnswer.Enqueue(fncボタン(DialogResult.OK))
+        gqueAnswer.Enqueue(fnc検索選択(0))                 '1000001 東京都千代田区 千代田
+
+        subプログラム実行(1,
+            Sub(frm)
+                Dim txt郵便番号 = fncTxt(frm, "txt郵便番号")
+                fncTxt(frm, "txt住所1").Text = ""
+                txt郵便番号.Focus()
+                txt郵便番号.Text = ""
+                fnc実行(frm, "FrmH1201MT_KeyDown", frm, New KeyEventArgs(Keys.Home))
+                Assert.Equal("100-0001", txt郵便番号.Text)
+                Assert.False(txt郵便番号.Focused)
+                Assert.Equal("千代田", fncTxt(frm, "txt住所2").Text)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub 設定_Shift_F5で設定画面を開きキャンセルでは定義を変えない()
+        Dim bytBefore() As Byte = Nothing
+        gqueAnswer.Enqueue(
+            Sub(frm As Form)
+                Assert.IsType(Of H1201MT.FrmH1201MT_設定)(frm)
+                Assert.Equal(40, fnc子コントロール(Of DataGridView)(frm).First().Rows.Count)
+                fnc子コントロール(Of Button)(frm).First(Function(b) b.Text = "キャンセル").PerformClick()
+            End Sub)
+
+        subプログラム実行(1,
+            Sub(frm)
+                bytBefore = File.ReadAllBytes(fnc起動パス("H1201MT_システムマスタメンテ.xml"))
+                fncFP(frm).cntsubFP_Disp(2)
+                fncFP(frm).cntFkey_Down_Chk(5)
+                Assert.Empty(gqueAnswer)
+            End Sub)
+
+        Assert.Equal(bytBefore, File.ReadAllBytes(fnc起動パス("H1201MT_システムマスタメンテ.xml")))
+    End Sub
+
 End Class
