@@ -10,79 +10,16 @@
 Public Class DbClassesCollection
 End Class
 
-'-------------------------------------------------------------------------------
-'   テスト用データベースの共通処理
-'-------------------------------------------------------------------------------
-Friend NotInheritable Class TestDb
-
-    Private Shared ReadOnly mobjLock As New Object
-    Private Shared mblnSchema As Boolean = False
-
-    '接続文字列(H1201MT_TEST_DB、無ければ既定)
-    Public Shared Function ConnectionString() As String
-        Dim str As String = Environment.GetEnvironmentVariable("H1201MT_TEST_DB")
-        If String.IsNullOrEmpty(str) Then
-            str = "Host=localhost;Port=5432;Username=h1201mt;Password=h1201mt;Database=h1201mt_test"
-        End If
-        Return str
-    End Function
-
-    'テストの置き場所から上へたどり、src/SQL/schema.sql のあるフォルダを返す
-    Public Shared Function RepoRoot() As String
-        '影コピーされても元の場所を指す CodeBase から始める
-        Dim dir As New DirectoryInfo(Path.GetDirectoryName(New Uri(GetType(TestDb).Assembly.CodeBase).LocalPath))
-        Do While dir IsNot Nothing
-            If File.Exists(Path.Combine(dir.FullName, "src", "SQL", "schema.sql")) Then
-                Return dir.FullName
-            End If
-            dir = dir.Parent
-        Loop
-        Throw New InvalidOperationException("src/SQL/schema.sql が見つかりません")
-    End Function
-
-    '開いた接続を返す。最初の1回だけ schema.sql を流す
-    Public Shared Function Open() As Npgsql.NpgsqlConnection
-        Dim cnn As New Npgsql.NpgsqlConnection(ConnectionString())
-        cnn.Open()
-        SyncLock mobjLock
-            If Not mblnSchema Then
-                Exec(cnn, File.ReadAllText(Path.Combine(RepoRoot(), "src", "SQL", "schema.sql")))
-                mblnSchema = True
-            End If
-        End SyncLock
-        Return cnn
-    End Function
-
-    'SQL を実行する。値は順に @p0, @p1 ... で渡す(Nothing は NULL)
-    Public Shared Function Exec(cnn As Npgsql.NpgsqlConnection, strSQL As String, ParamArray values() As Object) As Integer
-        Using cmd = fncCommand(cnn, strSQL, values)
-            Return cmd.ExecuteNonQuery()
-        End Using
-    End Function
-
-    '1つ目の値を返す
-    Public Shared Function Scalar(cnn As Npgsql.NpgsqlConnection, strSQL As String, ParamArray values() As Object) As Object
-        Using cmd = fncCommand(cnn, strSQL, values)
-            Return cmd.ExecuteScalar()
-        End Using
-    End Function
-
-    Private Shared Function fncCommand(cnn As Npgsql.NpgsqlConnection, strSQL As String, values() As Object) As Npgsql.NpgsqlCommand
-        Dim cmd As New Npgsql.NpgsqlCommand(strSQL, cnn)
-        For inti As Integer = 0 To values.Length - 1
-            cmd.Parameters.AddWithValue("p" & inti, If(values(inti), DBNull.Value))
-        Next
-        Return cmd
-    End Function
+Friend Module ModDbClassesTest
 
     'テスト用の行を全部消す
-    Public Shared Sub subClear(cnn As Npgsql.NpgsqlConnection)
-        Exec(cnn, "delete from systm where kaisya between @p0 and @p1", 9001, 9009)
-        Exec(cnn, "delete from tanto where kaisya = @p0", 9001)
-        Exec(cnn, "delete from zipmf where cd between @p0 and @p1", 9990001, 9990009)
+    Public Sub subテスト行削除(cnn As Npgsql.NpgsqlConnection)
+        subExec(cnn, "delete from systm where kaisya between @p0 and @p1", 9001, 9009)
+        subExec(cnn, "delete from tanto where kaisya = @p0", 9001)
+        subExec(cnn, "delete from zipmf where cd between @p0 and @p1", 9990001, 9990009)
     End Sub
 
-End Class
+End Module
 
 '-------------------------------------------------------------------------------
 '   システムマスタ(systm)
@@ -95,19 +32,19 @@ Public Class SYSTMTests
     Private ReadOnly mobj As New clsSYSTM.mclsSYSTM
 
     Public Sub New()
-        mcnn = TestDb.Open()
-        TestDb.subClear(mcnn)
+        mcnn = fncTestDB_Open()
+        subテスト行削除(mcnn)
         mobj.mcnnMate = mcnn
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        TestDb.subClear(mcnn)
+        subテスト行削除(mcnn)
         mcnn.Close()
     End Sub
 
     '一部の列だけの行(addr2・fax・janaldir は NULL)
     Private Sub sub行追加(intKaisya As Integer)
-        TestDb.Exec(mcnn, "insert into systm (kaisya, nm, zipcd, addr1, sime, hajime, tgban, price1, price8, s_time, multi_tax, houjinno, tnmtno, pgmid, tanto, upddate) " &
+        subExec(mcnn, "insert into systm (kaisya, nm, zipcd, addr1, sime, hajime, tgban, price1, price8, s_time, multi_tax, houjinno, tnmtno, pgmid, tanto, upddate) " &
                           "values (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10, @p11, @p12, @p13, @p14, now())",
                     intKaisya, "テスト商事", "123-4567", "東京都千代田区", 20, 4, 55, 100D, 70D, 2300, 1, 1234567890123L, 3, "H1201MT", 1L)
     End Sub
@@ -171,8 +108,8 @@ Public Class SYSTMTests
 
         Assert.True(mobj.fncシステム_新規())
 
-        Assert.Equal(42L, TestDb.Scalar(mcnn, "select tanto from systm where kaisya = @p0", 9002))
-        Assert.Equal(True, TestDb.Scalar(mcnn, "select upddate > localtimestamp - interval '1 minute' from systm where kaisya = @p0", 9002))
+        Assert.Equal(42L, fncScalar(mcnn, "select tanto from systm where kaisya = @p0", 9002))
+        Assert.Equal(True, fncScalar(mcnn, "select upddate > localtimestamp - interval '1 minute' from systm where kaisya = @p0", 9002))
         Assert.True(fnc読込(9002))
         Assert.Equal(fnc見本(9002), mobj.mudtSYSTM(0))
     End Sub
@@ -183,7 +120,7 @@ Public Class SYSTMTests
         mobj.mudtSYSTM(0) = fnc見本(9003)
 
         Assert.False(mobj.fncシステム_新規())
-        Assert.Equal("テスト商事", TestDb.Scalar(mcnn, "select nm from systm where kaisya = @p0", 9003))
+        Assert.Equal("テスト商事", fncScalar(mcnn, "select nm from systm where kaisya = @p0", 9003))
     End Sub
 
     <Fact>
@@ -195,7 +132,7 @@ Public Class SYSTMTests
 
         Assert.True(mobj.fncシステム_変更())
 
-        Assert.Equal(77L, TestDb.Scalar(mcnn, "select tanto from systm where kaisya = @p0", 9004))
+        Assert.Equal(77L, fncScalar(mcnn, "select tanto from systm where kaisya = @p0", 9004))
         Assert.True(fnc読込(9004))
         Assert.Equal(fnc見本(9004), mobj.mudtSYSTM(0))
     End Sub
@@ -214,7 +151,7 @@ Public Class SYSTMTests
         mobj.mudtSYSTM(0).mintKAISYA = 9005
 
         Assert.True(mobj.fncシステム_削除())
-        Assert.Equal(0L, TestDb.Scalar(mcnn, "select count(*) from systm where kaisya = @p0", 9005))
+        Assert.Equal(0L, fncScalar(mcnn, "select count(*) from systm where kaisya = @p0", 9005))
         Assert.False(mobj.fncシステム_削除())
     End Sub
 
@@ -231,7 +168,7 @@ Public Class SYSTMTests
 
     <Fact>
     Public Sub 接続が閉じていてもFalseを返す()
-        mobj.mcnnMate = New Npgsql.NpgsqlConnection(TestDb.ConnectionString())
+        mobj.mcnnMate = New Npgsql.NpgsqlConnection(gstrTestDB)
         mobj.mudtSYSTM(0) = fnc見本(9006)
 
         Assert.False(mobj.fncシステム_get())
@@ -252,15 +189,15 @@ Public Class TANTO_ZIPMFTests
     Private ReadOnly mcnn As Npgsql.NpgsqlConnection
 
     Public Sub New()
-        mcnn = TestDb.Open()
-        TestDb.subClear(mcnn)
-        TestDb.Exec(mcnn, "insert into tanto (kaisya, cd, nm, level, password) values (@p0, @p1, @p2, @p3, @p4), (@p0, @p5, @p6, @p7, @p8)",
+        mcnn = fncTestDB_Open()
+        subテスト行削除(mcnn)
+        subExec(mcnn, "insert into tanto (kaisya, cd, nm, level, password) values (@p0, @p1, @p2, @p3, @p4), (@p0, @p5, @p6, @p7, @p8)",
                     9001, 900001L, "山田 太郎", 1, 0, 900002L, "佐藤 花子", 5, 1234)
-        TestDb.Exec(mcnn, "insert into zipmf (cd, nm1, nm2) values (@p0, @p1, @p2)", 9990001, "東京都千代田区", "丸の内")
+        subExec(mcnn, "insert into zipmf (cd, nm1, nm2) values (@p0, @p1, @p2)", 9990001, "東京都千代田区", "丸の内")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        TestDb.subClear(mcnn)
+        subテスト行削除(mcnn)
         mcnn.Close()
     End Sub
 
@@ -309,7 +246,7 @@ Public Class CommDBTests
     Implements IDisposable
 
     Private ReadOnly mstrDir As String = Path.Combine(Path.GetTempPath(), "H1201MT_" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly mstrSrcIni As String = Path.Combine(TestDb.RepoRoot(), "src", "INI", "初期設定.xml")
+    Private ReadOnly mstrSrcIni As String = fncRepoPath(Path.Combine("src", "INI", "初期設定.xml"))
     Private ReadOnly mobj As New cls共通処理.clsCommDB
 
     Public Sub New()
@@ -377,7 +314,7 @@ Public Class CommDBTests
 
     <Fact>
     Public Sub DBOpen_テスト用データベースに接続し今日の日付を読む()
-        mobj.Xml初期設定.Xmlオラクル = TestDb.ConnectionString()
+        mobj.Xml初期設定.Xmlオラクル = gstrTestDB
         Dim intBefore As Integer = CInt(Now.ToString("yyyyMMdd"))
 
         Assert.True(mobj.pfcDBOpen())

@@ -8,46 +8,25 @@ Imports frmMASTER_GET
 ''' <summary>Connection and the rows these tests own: staff codes 990000-990099, postal codes 1-99.</summary>
 Friend Module DialogTestData
 
-    Friend Function fncDlgOpen() As Npgsql.NpgsqlConnection
-        Dim strCnn As String = Environment.GetEnvironmentVariable("H1201MT_TEST_DB")
-        If String.IsNullOrEmpty(strCnn) Then
-            strCnn = "Host=localhost;Port=5432;Username=h1201mt;Password=h1201mt;Database=h1201mt_test"
-        End If
-        Dim cnn As New Npgsql.NpgsqlConnection(strCnn)
-        cnn.Open()
-        Return cnn
-    End Function
-
-    Private Sub subDlgExec(ByVal cnn As Npgsql.NpgsqlConnection, ByVal strSQL As String, ParamArray objValues() As Object)
-        Using cmd As New Npgsql.NpgsqlCommand(strSQL, cnn)
-            For i As Integer = 0 To objValues.Length - 1
-                cmd.Parameters.AddWithValue("p" & i, If(objValues(i), DBNull.Value))
-            Next
-            cmd.ExecuteNonQuery()
-        End Using
-    End Sub
-
-    ''' <summary>Creates the two tables if missing and puts back this file's rows.</summary>
+    ''' <summary>Puts back this file's rows.</summary>
     Friend Sub subDlgRows(ByVal cnn As Npgsql.NpgsqlConnection)
-        subDlgExec(cnn, "create table if not exists tanto (kaisya int, cd bigint, nm varchar, level int, password int, primary key (kaisya, cd))")
-        subDlgExec(cnn, "create table if not exists zipmf (cd int primary key, nm1 varchar, nm2 varchar)")
         subDlgClear(cnn)
         ' Company 1 inserted out of order; company 2 shares one code with company 1.
         For Each r In {New Object() {1, 990003L, "担当Ｃ"}, New Object() {1, 990001L, "担当Ａ"},
                        New Object() {1, 990002L, "担当Ｂ"}, New Object() {2, 990001L, "他社同番"},
                        New Object() {2, 990011L, "他社担当"}}
-            subDlgExec(cnn, "insert into tanto (kaisya, cd, nm, level, password) values (@p0, @p1, @p2, 1, 0)", r(0), r(1), r(2))
+            subExec(cnn, "insert into tanto (kaisya, cd, nm, level, password) values (@p0, @p1, @p2, 1, 0)", r(0), r(1), r(2))
         Next
         For i As Integer = 1 To 6
             ' Code 3 has no second half of the name.
-            subDlgExec(cnn, "insert into zipmf (cd, nm1, nm2) values (@p0, @p1, @p2)", i, "テスト県", If(i = 3, Nothing, "町" & i))
+            subExec(cnn, "insert into zipmf (cd, nm1, nm2) values (@p0, @p1, @p2)", i, "テスト県", If(i = 3, Nothing, "町" & i))
         Next
     End Sub
 
     ''' <summary>Removes this file's rows.</summary>
     Friend Sub subDlgClear(ByVal cnn As Npgsql.NpgsqlConnection)
-        subDlgExec(cnn, "delete from tanto where cd between @p0 and @p1", 990000L, 990099L)
-        subDlgExec(cnn, "delete from zipmf where cd between @p0 and @p1", 1, 99)
+        subExec(cnn, "delete from tanto where cd between @p0 and @p1", 990000L, 990099L)
+        subExec(cnn, "delete from zipmf where cd between @p0 and @p1", 1, 99)
     End Sub
 
     ''' <summary>Shows dlg modally, runs act once it is up, and returns what act threw (or Nothing).</summary>
@@ -96,7 +75,7 @@ End Class
 Public Class MsGetListTests
     Implements IDisposable
 
-    Private ReadOnly mcnn As Npgsql.NpgsqlConnection = fncDlgOpen()
+    Private ReadOnly mcnn As Npgsql.NpgsqlConnection = fncTestDB_Open()
     Private ReadOnly mdlg As New frmMs_Get With {.mcnnMate = mcnn}
 
     Public Sub New()
@@ -156,7 +135,7 @@ End Class
 Public Class MsGetPickTests
     Implements IDisposable
 
-    Private ReadOnly mcnn As Npgsql.NpgsqlConnection = fncDlgOpen()
+    Private ReadOnly mcnn As Npgsql.NpgsqlConnection = fncTestDB_Open()
     Private ReadOnly mdlg As New frmMs_Get With {.mcnnMate = mcnn, .mintInMaster = 24, .mblnInCond1_Flag = True,
                                                  .mlngInCond1_From = 2, .mlngInCond1_To = 4}
 

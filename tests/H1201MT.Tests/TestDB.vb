@@ -39,7 +39,7 @@ Public Module ModTestDB
     Public Sub subExec(ByVal cnn As Npgsql.NpgsqlConnection, ByVal strSQL As String, ParamArray objValue() As Object)
         Using cmd As New Npgsql.NpgsqlCommand(strSQL, cnn)
             For intI As Integer = 0 To objValue.Length - 1
-                cmd.Parameters.AddWithValue("p" & intI, objValue(intI))
+                cmd.Parameters.AddWithValue("p" & intI, If(objValue(intI), DBNull.Value))
             Next
             cmd.ExecuteNonQuery()
         End Using
