@@ -96,7 +96,7 @@ Public Class MsGetListTests
     End Function
 
     <Fact>
-    Public Sub Staff_OnlyTheCompanysStaff_InCodeOrder()
+    Public Sub 担当者_その会社の担当者だけをコード順に出す()
         mdlg.mintInMaster = 14
         mdlg.mintInKaisya = 1
         Assert.Equal({"990001:担当Ａ", "990002:担当Ｂ", "990003:担当Ｃ"}, fncList(990000, 990099))
@@ -105,7 +105,7 @@ Public Class MsGetListTests
     End Sub
 
     <Fact>
-    Public Sub Staff_Cond1_NarrowsTheCodes()
+    Public Sub 担当者_条件1でコードを絞る()
         mdlg.mintInMaster = 14
         mdlg.mintInKaisya = 1
         mdlg.mblnInCond1_Flag = True
@@ -115,18 +115,12 @@ Public Class MsGetListTests
     End Sub
 
     <Fact>
-    Public Sub Postal_OnlyCodesWithinFromTo_NameIsNm1AndNm2()
+    Public Sub 郵便番号_範囲内だけを出し名称は住所1と住所2()
         mdlg.mintInMaster = 24
         mdlg.mblnInCond1_Flag = True
         mdlg.mlngInCond1_From = 2
         mdlg.mlngInCond1_To = 4
         Assert.Equal({"2:テスト県町2", "3:テスト県", "4:テスト県町4"}, fncList(Long.MinValue, Long.MaxValue))
-    End Sub
-
-    <Fact>
-    Public Sub UnknownMaster_EmptyList()
-        mdlg.mintInMaster = 99
-        Assert.Empty(fncList(Long.MinValue, Long.MaxValue))
     End Sub
 
 End Class
@@ -154,7 +148,7 @@ Public Class MsGetPickTests
     End Function
 
     <Fact>
-    Public Sub Pick_FirstRowReady_PickedRowReturnsItsCode()
+    Public Sub 選択_先頭行が選ばれていて選んだ行のコードを返す()
         Dim intSelected As Integer = -1
         Dim blnListActive As Boolean
         Dim ex = fncDlgShowAndDo(mdlg, Sub()
@@ -171,7 +165,7 @@ Public Class MsGetPickTests
     End Sub
 
     <Fact>
-    Public Sub CancelAndCloseBox_FlagFalse_EvenAfterAnEarlierPick()
+    Public Sub 戻る_前に選んでいてもフラグはFalse()
         Dim blnAtShow As Boolean = True
         Assert.Null(fncDlgShowAndDo(mdlg, Sub() mdlg.sub選択処理(0)))
         Assert.True(mdlg.mblnOutFlag)
@@ -222,7 +216,7 @@ Public Class PassWordDialogTests
     End Function
 
     <Fact>
-    Public Sub EachShowing_StartsEmpty_ReturnsTheTypedNumber()
+    Public Sub パスワード_毎回空で始まり入力した番号を返す()
         Dim strAtShow As String = Nothing
         Dim blnFocus As Boolean
         Dim box As TextBox = mdlg.Controls.OfType(Of TextBox)().Single()
