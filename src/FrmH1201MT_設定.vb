@@ -109,6 +109,20 @@ Public Class FrmH1201MT_設定
 
 #Region " イベント "
 
+    Public Shadows Function ShowDialog() As DialogResult
+        '-------------------------------------------------------------------------------
+        '   機能      : 設定画面の表示
+        '   機能説明  : 閉じた時に呼び出し元の入力項目へフォーカスを戻す
+        '               （Mono はキー入力が呼び出し元へ戻らないため）
+        '-------------------------------------------------------------------------------
+        Dim con項目 As Control = Application.OpenForms.Cast(Of Form).Last(Function(f) f IsNot Me And f.Visible).ActiveControl
+
+        ShowDialog = MyBase.ShowDialog()
+        If con項目 IsNot Nothing Then
+            con項目.Focus()
+        End If
+    End Function
+
     Private Sub FrmH1201MT_設定_Load(sender As Object, e As EventArgs) Handles Me.Load
         '-------------------------------------------------------------------------------
         '   機能      : 画面定義を読み込んで一覧に表示する
