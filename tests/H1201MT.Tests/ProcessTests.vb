@@ -35,13 +35,13 @@ Public Class ProcessTests
             Do While fncXdotool("search --pid " & prc.Id).Trim() = "" And Now < datLimit
                 Threading.Thread.Sleep(500)
             Loop
-            Threading.Thread.Sleep(3000)                   '開始処理の終わりを待つ
+            Threading.Thread.Sleep(5000)                   '開始処理の終わりを待つ
             fncXdotool("mousemove 640 512")                'キーはポインタの下の画面へ行く
             fncXdotool("type --delay 50 E2E")              '会社名（全選択の上に入力）
             fncXdotool("key --delay 200 Down Down Down Down Down Down Down Down")
             fncXdotool("type --delay 50 25")               '締日
             fncXdotool("key F12")
-            Threading.Thread.Sleep(1500)
+            Threading.Thread.Sleep(3000)
             fncXdotool("key Return")                       '実行してもいいですか → はい
             Assert.True(prc.WaitForExit(20000), "F12 の後にプログラムが終わりません")
         End Using
