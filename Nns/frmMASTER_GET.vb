@@ -118,7 +118,7 @@ Namespace frmMASTER_GET
             AddHandler btn選択.Click, AddressOf btn選択_Click
             AddHandler btn戻る.Click, AddressOf btn戻る_Click
             For Each txt As TextBox In New TextBox() {txt条件1_From, txt条件1_To, txt条件2_From, txt条件2_To}
-                AddHandler txt.KeyPress, AddressOf txt条件_KeyPress
+                AddHandler txt.KeyPress, AddressOf sub数字だけ_KeyPress
             Next
         End Sub
 
@@ -227,7 +227,6 @@ Namespace frmMASTER_GET
             Dim dtリスト As New DataTable
             Dim strSQL As String
             Dim lstWhere As New List(Of String)
-            Dim blnOpen As Boolean = False
 
             dtリスト.Columns.Add("cd", GetType(Long))
             dtリスト.Columns.Add("nm", GetType(String))
@@ -252,39 +251,29 @@ Namespace frmMASTER_GET
             End If
             strSQL &= " order by cd"
 
-            If mcnnMate.State <> ConnectionState.Open Then
-                mcnnMate.Open()
-                blnOpen = True
-            End If
-            Try
-                Using cmd As New Npgsql.NpgsqlCommand(strSQL, mcnnMate)
-                    If mintInMaster = 14 Then
-                        cmd.Parameters.AddWithValue("kaisya", mintInKaisya)
-                    End If
-                    If mblnInCond1_Flag = True Then
-                        cmd.Parameters.AddWithValue("from1", mlngInCond1_From)
-                        cmd.Parameters.AddWithValue("to1", mlngInCond1_To)
-                    End If
-                    If mblnInCond2_Flag = True Then
-                        cmd.Parameters.AddWithValue("from2", mlngInCond2_From)
-                        cmd.Parameters.AddWithValue("to2", mlngInCond2_To)
-                    End If
-                    Using rdr As Npgsql.NpgsqlDataReader = cmd.ExecuteReader()
-                        While rdr.Read()
-                            If mintInMaster = 14 Then
-                                dtリスト.Rows.Add(Convert.ToInt64(rdr("cd")), rdr("nm").ToString())
-                            Else
-                                dtリスト.Rows.Add(Convert.ToInt64(rdr("cd")),
-                                                  rdr("nm1").ToString() & rdr("nm2").ToString())
-                            End If
-                        End While
-                    End Using
-                End Using
-            Finally
-                If blnOpen = True Then
-                    mcnnMate.Close()
+            Using cmd As New Npgsql.NpgsqlCommand(strSQL, mcnnMate)
+                If mintInMaster = 14 Then
+                    cmd.Parameters.AddWithValue("kaisya", mintInKaisya)
                 End If
-            End Try
+                If mblnInCond1_Flag = True Then
+                    cmd.Parameters.AddWithValue("from1", mlngInCond1_From)
+                    cmd.Parameters.AddWithValue("to1", mlngInCond1_To)
+                End If
+                If mblnInCond2_Flag = True Then
+                    cmd.Parameters.AddWithValue("from2", mlngInCond2_From)
+                    cmd.Parameters.AddWithValue("to2", mlngInCond2_To)
+                End If
+                Using rdr As Npgsql.NpgsqlDataReader = cmd.ExecuteReader()
+                    While rdr.Read()
+                        If mintInMaster = 14 Then
+                            dtリスト.Rows.Add(Convert.ToInt64(rdr("cd")), rdr("nm").ToString())
+                        Else
+                            dtリスト.Rows.Add(Convert.ToInt64(rdr("cd")),
+                                              rdr("nm1").ToString() & rdr("nm2").ToString())
+                        End If
+                    End While
+                End Using
+            End Using
 
             Return dtリスト
         End Function
@@ -407,8 +396,8 @@ Namespace frmMASTER_GET
             End Select
         End Sub
 
-        Private Sub txt条件_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs)
-            ' Half-width digits only (and control keys such as Backspace).
+        Friend Shared Sub sub数字だけ_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs)
+            ' Half-width digits only (and control keys such as Backspace); the password box uses it too.
             If (e.KeyChar < "0"c OrElse e.KeyChar > "9"c) AndAlso Char.IsControl(e.KeyChar) = False Then
                 e.Handled = True
             End If

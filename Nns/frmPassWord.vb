@@ -53,7 +53,7 @@ Namespace frmMASTER_GET
 
             AddHandler Me.VisibleChanged, AddressOf frmPassWord_VisibleChanged
             AddHandler Me.KeyDown, AddressOf frmPassWord_KeyDown
-            AddHandler txtパスワード.KeyPress, AddressOf txtパスワード_KeyPress
+            AddHandler txtパスワード.KeyPress, AddressOf frmMs_Get.sub数字だけ_KeyPress
             AddHandler btnOK.Click, AddressOf btnOK_Click
             AddHandler btn取消.Click, AddressOf btn取消_Click
         End Sub
@@ -110,13 +110,6 @@ Namespace frmMASTER_GET
                         Call subOK処理()
                     End If
             End Select
-        End Sub
-
-        Private Sub txtパスワード_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs)
-            ' Half-width digits only (and control keys such as Backspace).
-            If (e.KeyChar < "0"c OrElse e.KeyChar > "9"c) AndAlso Char.IsControl(e.KeyChar) = False Then
-                e.Handled = True
-            End If
         End Sub
 
         Private Sub btnOK_Click(ByVal sender As Object, ByVal e As EventArgs)
