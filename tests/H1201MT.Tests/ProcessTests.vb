@@ -46,11 +46,7 @@ Public Class ProcessTests
             Assert.True(prc.WaitForExit(20000), "F12 の後にプログラムが終わりません")
         End Using
 
-        Using rdr = New Npgsql.NpgsqlCommand("select nm, sime from systm where kaisya = 1", cnn).ExecuteReader()
-            Assert.True(rdr.Read())
-            Assert.Equal("E2E", rdr.GetString(0))
-            Assert.Equal(25, rdr.GetInt32(1))
-        End Using
+        Assert.Equal(New Object() {"E2E", 25}, fnc行(cnn, "select nm, sime from systm where kaisya = 1"))
         cnn.Close()
         Directory.Delete(strDir, True)
     End Sub

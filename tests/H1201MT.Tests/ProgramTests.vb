@@ -74,14 +74,8 @@ Public Class ProgramTests
                 Assert.True(CBool(fnc実行(frm, "fnc変更処理")))
             End Sub)
 
-        Using rdr = New Npgsql.NpgsqlCommand("select nm, sime, snban, tgban, tanto from systm where kaisya = 1", mcnn).ExecuteReader()
-            Assert.True(rdr.Read())
-            Assert.Equal("変更後商事", rdr.GetString(0))
-            Assert.Equal(25, rdr.GetInt32(1))
-            Assert.Equal(3, rdr.GetInt32(2))
-            Assert.Equal(5, rdr.GetInt32(3))
-            Assert.Equal(1L, rdr.GetInt64(4))
-        End Using
+        Assert.Equal(New Object() {"変更後商事", 25, 3, 5, 1L},
+                     fnc行(mcnn, "select nm, sime, snban, tgban, tanto from systm where kaisya = 1"))
     End Sub
 
     <Fact>
@@ -100,16 +94,8 @@ Public Class ProgramTests
                 Assert.True(CBool(fnc実行(frm, "fnc新規登録処理")))
             End Sub)
 
-        Using rdr = New Npgsql.NpgsqlCommand("select nm, sime, snban, tgban, tnmtno, pgmid, tanto from systm where kaisya = 2", mcnn).ExecuteReader()
-            Assert.True(rdr.Read())
-            Assert.Equal("新会社", rdr.GetString(0))
-            Assert.Equal(99, rdr.GetInt32(1))
-            Assert.Equal(3, rdr.GetInt32(2))
-            Assert.Equal(5, rdr.GetInt32(3))
-            Assert.Equal(1, rdr.GetInt32(4))
-            Assert.Equal("H1201MT", rdr.GetString(5))
-            Assert.Equal(1L, rdr.GetInt64(6))
-        End Using
+        Assert.Equal(New Object() {"新会社", 99, 3, 5, 1, "H1201MT", 1L},
+                     fnc行(mcnn, "select nm, sime, snban, tgban, tnmtno, pgmid, tanto from systm where kaisya = 2"))
     End Sub
 
     <Fact>

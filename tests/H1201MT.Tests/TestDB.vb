@@ -34,26 +34,44 @@ Public Module ModTestDB
     End Function
 
     '-------------------------------------------------------------------------------
-    '   機能      : SQL 実行（値は @p0, @p1 … のパラメータで渡す）
+    '   機能      : SQL のコマンド作成（値は @p0, @p1 … のパラメータ、Nothing は NULL）
+    '-------------------------------------------------------------------------------
+    Private Function fncCommand(ByVal cnn As Npgsql.NpgsqlConnection, ByVal strSQL As String, ByVal objValue() As Object) As Npgsql.NpgsqlCommand
+        Dim cmd As New Npgsql.NpgsqlCommand(strSQL, cnn)
+        For intI As Integer = 0 To objValue.Length - 1
+            cmd.Parameters.AddWithValue("p" & intI, If(objValue(intI), DBNull.Value))
+        Next
+        Return cmd
+    End Function
+
+    '-------------------------------------------------------------------------------
+    '   機能      : SQL 実行
     '-------------------------------------------------------------------------------
     Public Sub subExec(ByVal cnn As Npgsql.NpgsqlConnection, ByVal strSQL As String, ParamArray objValue() As Object)
-        Using cmd As New Npgsql.NpgsqlCommand(strSQL, cnn)
-            For intI As Integer = 0 To objValue.Length - 1
-                cmd.Parameters.AddWithValue("p" & intI, If(objValue(intI), DBNull.Value))
-            Next
+        Using cmd = fncCommand(cnn, strSQL, objValue)
             cmd.ExecuteNonQuery()
         End Using
     End Sub
 
     '-------------------------------------------------------------------------------
-    '   機能      : 1 値の取得（値は @p0, @p1 … のパラメータで渡す）
+    '   機能      : 1 値の取得
     '-------------------------------------------------------------------------------
     Public Function fncScalar(ByVal cnn As Npgsql.NpgsqlConnection, ByVal strSQL As String, ParamArray objValue() As Object) As Object
-        Using cmd As New Npgsql.NpgsqlCommand(strSQL, cnn)
-            For intI As Integer = 0 To objValue.Length - 1
-                cmd.Parameters.AddWithValue("p" & intI, objValue(intI))
-            Next
+        Using cmd = fncCommand(cnn, strSQL, objValue)
             Return cmd.ExecuteScalar()
+        End Using
+    End Function
+
+    '-------------------------------------------------------------------------------
+    '   機能      : 1 行の取得
+    '   返り値    : 列の値の配列（行が無ければ Nothing）
+    '-------------------------------------------------------------------------------
+    Public Function fnc行(ByVal cnn As Npgsql.NpgsqlConnection, ByVal strSQL As String, ParamArray objValue() As Object) As Object()
+        Using cmd = fncCommand(cnn, strSQL, objValue), rdr = cmd.ExecuteReader()
+            If Not rdr.Read() Then Return Nothing
+            Dim objRow(rdr.FieldCount - 1) As Object
+            rdr.GetValues(objRow)
+            Return objRow
         End Using
     End Function
 
