@@ -15,11 +15,11 @@ Partial Public Class mFrmH1201MT
         ''Ini項目設定処理
         If gobjCommDB.pfc共通開始() = False Then
             MsgBox("プログラム開始できませんでした。強制終了いたします。")
-            Exit Sub
+            End
         End If
         If gobjCommDB.pfcDBOpen() = False Then
             MsgBox("データベースに接続できませんでした。強制終了いたします。")
-            Exit Sub
+            End
         End If
         ' Handed over only after pfcDBOpen succeeds, so every helper and the lookup dialog share
         ' the opened connection and common object.
