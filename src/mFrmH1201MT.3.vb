@@ -309,10 +309,11 @@ Partial Public Class mFrmH1201MT
         If mblnChk_Cancel = True Or NnsTextBox.NnsTextBox.NnsErrValueSh = True Then
             NnsTextBox.NnsTextBox.NnsExitCheckSh = False
         Else
-            ' A blank active field becomes 0, so numeric conversions such as CInt in sub入力制限 never
-            ' get an empty string.
-            If Me.ActiveControl.Text = "" Then
-                Me.ActiveControl.Text = 0
+            ' A blank numeric field being left becomes 0, so numeric conversions such as CInt in
+            ' sub入力制限 never get an empty string. Text fields may stay blank, and so does the
+            ' company number, whose LostFocus check reads a blank as not entered.
+            If NnsTxt.Text = "" And NnsTxt.NnsMode = NnsTextBox.NnsTextBox.USE_MODE.数値入力 And NnsTxt IsNot txt会社番号 Then
+                NnsTxt.Text = 0
                 intTag枝番 = 0
             End If
             intTag追加 = CType(DirectCast(sender, NnsTextBox.NnsTextBox).Tag, Integer)
@@ -575,6 +576,7 @@ Partial Public Class mFrmH1201MT
             ' The settings dialog is modal, and the key panel is redrawn once it closes.
             frm = New FrmH1201MT_設定
             frm.ShowDialog()
+            frm.Dispose()
             frm = Nothing
             CntFP.cntsubFP_Disp(1)
         End If

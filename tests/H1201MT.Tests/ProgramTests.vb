@@ -161,6 +161,16 @@ Public Class ProgramTests
                 txt期首.Focus()
                 Assert.Contains(" 締日を設定してください 月末(99)です。", glstMessage)
                 fncFP(frm).cntFkey_Down_Chk(12)            '締日のメッセージ中の F12 も何もしない
+
+                txt締日.Text = "20"
+                fncTxt(frm, "txt暦差").Focus()
+                txt締日.Text = ""
+                txt締日.Focus()
+                Assert.Equal("", txt締日.Text)              '移った先の空の項目には 0 を入れない
+                glstMessage.Clear()
+                txt期首.Focus()
+                Assert.Equal("0", txt締日.Text)             '空のまま抜けた締日は 0 になり締日のチェックを受ける
+                Assert.Contains(" 締日を設定してください 月末(99)です。", glstMessage)
             End Sub)
     End Sub
 
