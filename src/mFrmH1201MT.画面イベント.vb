@@ -83,15 +83,13 @@ Partial Public Class mFrmH1201MT
         cntTextBox(8) = txt元号名
         cntTextBox(9) = txt暦差
         cntTextBox(10) = txt締日
-        ' Slots 11, 12, 13 and 17 use the key constants, so F検索, F実行, F担当 and F設定 must equal those
-        ' numbers. Otherwise a slot stays empty and the AddHandler loop fails on it.
-        cntTextBox(F検索) = txt期首
-        cntTextBox(F実行) = txt発注連番
-        cntTextBox(F担当) = txt仕入連番
+        cntTextBox(11) = txt期首
+        cntTextBox(12) = txt発注連番
+        cntTextBox(13) = txt仕入連番
         cntTextBox(14) = txtタグ連番
         cntTextBox(15) = txt移動連番
         cntTextBox(16) = txt売上連番
-        cntTextBox(F設定) = txt請求連番
+        cntTextBox(17) = txt請求連番
         cntTextBox(18) = txt棚卸連番
         cntTextBox(19) = txtロス破棄
         cntTextBox(20) = txt価格設定1

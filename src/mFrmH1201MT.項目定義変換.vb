@@ -55,15 +55,13 @@ Partial Public Class mFrmH1201MT
         Call sub各項目定義変換処理(strData, 10)
 
         strData = Split(mXml画面定義.Xml期首, ",")   '項目情報読込み
-        ' F検索, F実行, F担当 and F設定 double as slot numbers 11, 12, 13 and 17 here. Changing those
-        ' constants moves these fields to other slots.
-        Call sub各項目定義変換処理(strData, F検索)
+        Call sub各項目定義変換処理(strData, 11)
 
         strData = Split(mXml画面定義.Xml発注連番, ",") '項目情報読込み
-        Call sub各項目定義変換処理(strData, F実行)
+        Call sub各項目定義変換処理(strData, 12)
 
         strData = Split(mXml画面定義.Xml仕入連番, ",")   '項目情報読込み
-        Call sub各項目定義変換処理(strData, F担当)
+        Call sub各項目定義変換処理(strData, 13)
 
         strData = Split(mXml画面定義.Xmlタグ連番, ",")   '項目情報読込み
         Call sub各項目定義変換処理(strData, 14)
@@ -75,7 +73,7 @@ Partial Public Class mFrmH1201MT
         Call sub各項目定義変換処理(strData, 16)
 
         strData = Split(mXml画面定義.Xml請求連番, ",")   '項目情報読込み
-        Call sub各項目定義変換処理(strData, F設定)
+        Call sub各項目定義変換処理(strData, 17)
 
         strData = Split(mXml画面定義.Xml棚卸連番, ",")   '項目情報読込み
         Call sub各項目定義変換処理(strData, 18)
@@ -200,10 +198,9 @@ Partial Public Class mFrmH1201MT
             .mintIndex = CType(strData(8), Integer)      '要素
             .mintTabStop = CType(strData(9), Integer) 'タブ順
             .mintHome = CType(strData(10), Integer)       'HOME
-            ' F検索, F実行 and F担当 also serve here as column indices 11, 12 and 13 of the entry.
-            .mstrNewSet = Trim(strData(F検索))               '修正
-            .mstrMemo1 = Trim(strData(F実行))            '業務名称
-            .mstrMemo2 = Trim(strData(F担当))        'プログラム名
+            .mstrNewSet = Trim(strData(11))               '修正
+            .mstrMemo1 = Trim(strData(12))            '業務名称
+            .mstrMemo2 = Trim(strData(13))        'プログラム名
         End With
     End Sub
 
