@@ -92,26 +92,25 @@ Partial Public Class mFrmH1201MT
     Private Sub sub会社番号判定_Get(ByVal intKaisya As Integer)
         ' An existing number is accepted only when undecided (0), changing (2) or deleting (3). In
         ' new mode (1) it is rejected. Undecided turns into change, and delete stays delete.
-        If mint処理区分 = 0 Or _
-            mint処理区分 = 2 Or _
+        If mint処理区分 = フリー Or _
+            mint処理区分 = 変更 Or _
             mint処理区分 = 削除 Then
             Call subシステム内容表示()
             Me.lbl会社コメント.Text = ""
-            If mint処理区分 = 0 Then
-                mint処理区分 = 2
+            If mint処理区分 = フリー Then
+                mint処理区分 = 変更
             End If
 
             Call sub処理区分画面設定()
 
-            ' Fkey elements 1–9 are the numbered function keys. The named constants address higher
-            ' elements. subFkey_Function applies the array.
-            Fkey(1) = True     '次頁
-            Fkey(3) = True     '担当者
-            Fkey(5) = False    '全項目削除
-            Fkey(6) = False    '前項目へ
-            Fkey(7) = True     '次項目へ
-            Fkey(8) = True
-            Fkey(9) = False     '項目削除
+            ' Fkey is indexed by function key number. subFkey_Function applies the array.
+            Fkey(F終了) = True
+            Fkey(F中止) = True
+            Fkey(Fフリー) = False
+            Fkey(F新規) = False
+            Fkey(F変更) = True
+            Fkey(F削除) = True
+            Fkey(F出力) = False
             Fkey(F検索) = False    '検索
             Fkey(F実行) = True    '実行
 
@@ -143,11 +142,11 @@ Partial Public Class mFrmH1201MT
     Private Sub sub会社番号判定_Noget(ByVal intKaisya As Integer)
         ' A missing number is accepted only when undecided or already in new mode, because change
         ' and delete need a stored record.
-        If mint処理区分 = 0 Or _
-            mint処理区分 = 1 Then
+        If mint処理区分 = フリー Or _
+            mint処理区分 = 新規 Then
 
             Me.lbl会社コメント.Text = ""
-            mint処理区分 = 1
+            mint処理区分 = 新規
 
             ' Each field takes its default from a fixed mudt項目Data index, from 2 for the name to
             ' 40 for the last field. Reordering fields means reordering these indexes.
@@ -221,13 +220,13 @@ Partial Public Class mFrmH1201MT
 
             ' In new mode the operator, settings and item-navigation keys stay off until the
             ' record is saved.
-            Fkey(1) = True     '次頁
-            Fkey(3) = False     '担当者
-            Fkey(5) = False    '全項目削除
-            Fkey(6) = False    '前項目へ
-            Fkey(7) = False     '次項目へ
-            Fkey(8) = False
-            Fkey(9) = False     '項目削除
+            Fkey(F終了) = True
+            Fkey(F中止) = False
+            Fkey(Fフリー) = False
+            Fkey(F新規) = False
+            Fkey(F変更) = False
+            Fkey(F削除) = False
+            Fkey(F出力) = False
             Fkey(F検索) = False    '検索
             Fkey(F実行) = True    '実行
 
@@ -445,9 +444,9 @@ Partial Public Class mFrmH1201MT
         If gblnIni実行chk = False Then
 
         Else
-            If mint処理区分 = 1 Then
+            If mint処理区分 = 新規 Then
                 strMessage = "　新規登録処理　を実行してもいいですか？　"
-            ElseIf mint処理区分 = 2 Then
+            ElseIf mint処理区分 = 変更 Then
                 strMessage = "　変更登録処理　を実行してもいいですか？　"
             ElseIf mint処理区分 = 削除 Then
                 strMessage = "　削除処理　を実行してもいいですか？　"
@@ -467,7 +466,7 @@ Partial Public Class mFrmH1201MT
 
         blnEXISTS = gobjSystm.fncシステム_get
 
-        If mint処理区分 = 1 Then
+        If mint処理区分 = 新規 Then
 
             If blnEXISTS = True Then
                 MsgBox("すでに登録されています。" & vbCrLf & vbCrLf & _
@@ -485,7 +484,7 @@ Partial Public Class mFrmH1201MT
                 blnValue = False
             Else
 
-                If mint処理区分 = 2 Then
+                If mint処理区分 = 変更 Then
                     blnValue = fnc変更処理()
                 Else
                     blnValue = fnc削除処理()
@@ -496,10 +495,10 @@ Partial Public Class mFrmH1201MT
         ' The result is shown in the function panel. After success or failure the application then
         ' ends.
         If blnValue = True Then
-            If mint処理区分 = 1 Then
+            If mint処理区分 = 新規 Then
                 CntFP.mcntFPstrMsg = "会社番号 : " & mintKaisya & " を新規登録しました。"
 
-            ElseIf mint処理区分 = 2 Then
+            ElseIf mint処理区分 = 変更 Then
                 CntFP.mcntFPstrMsg = "会社番号 : " & mintKaisya & " を変更登録しました。"
 
             ElseIf mint処理区分 = 削除 Then

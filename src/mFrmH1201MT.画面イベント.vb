@@ -142,47 +142,47 @@ Partial Public Class mFrmH1201MT
         CntFP.mcntFPintF_FUNC(0) = True
 
         '色設定
-        CntFP.mcntFPintF_FUNC(1) = True
-        CntFP.mcntFPstrL_NAME(1) = "F1"
-        CntFP.mcntFPstrB_NAME(1) = "終了"                 'キーガイド
-        CntFP.mcntFPcolBColor(1) = Color.LightCoral       'キーガイド色
-        CntFP.mcntFPcolFColor(1) = Color.Black            'ラベルの色
+        CntFP.mcntFPintF_FUNC(F終了) = True
+        CntFP.mcntFPstrL_NAME(F終了) = "F1"
+        CntFP.mcntFPstrB_NAME(F終了) = "終了"                 'キーガイド
+        CntFP.mcntFPcolBColor(F終了) = Color.LightCoral       'キーガイド色
+        CntFP.mcntFPcolFColor(F終了) = Color.Black            'ラベルの色
 
-        CntFP.mcntFPintF_FUNC(3) = False
-        CntFP.mcntFPstrL_NAME(3) = "F3"
-        CntFP.mcntFPstrB_NAME(3) = "中止"
-        CntFP.mcntFPcolBColor(3) = Color.LightPink
-        CntFP.mcntFPcolFColor(3) = Color.Red
+        CntFP.mcntFPintF_FUNC(F中止) = False
+        CntFP.mcntFPstrL_NAME(F中止) = "F3"
+        CntFP.mcntFPstrB_NAME(F中止) = "中止"
+        CntFP.mcntFPcolBColor(F中止) = Color.LightPink
+        CntFP.mcntFPcolFColor(F中止) = Color.Red
 
-        CntFP.mcntFPintF_FUNC(5) = True
-        CntFP.mcntFPstrL_NAME(5) = "F5"
-        CntFP.mcntFPstrB_NAME(5) = "フリー"
-        CntFP.mcntFPcolBColor(5) = gcolBフリー
-        CntFP.mcntFPcolFColor(5) = gcolFフリー
+        CntFP.mcntFPintF_FUNC(Fフリー) = True
+        CntFP.mcntFPstrL_NAME(Fフリー) = "F5"
+        CntFP.mcntFPstrB_NAME(Fフリー) = "フリー"
+        CntFP.mcntFPcolBColor(Fフリー) = gcolBフリー
+        CntFP.mcntFPcolFColor(Fフリー) = gcolFフリー
 
-        CntFP.mcntFPintF_FUNC(6) = True
-        CntFP.mcntFPstrL_NAME(6) = "F6"
-        CntFP.mcntFPstrB_NAME(6) = "新規"
-        CntFP.mcntFPcolBColor(6) = gcolB新規
-        CntFP.mcntFPcolFColor(6) = gcolF新規
+        CntFP.mcntFPintF_FUNC(F新規) = True
+        CntFP.mcntFPstrL_NAME(F新規) = "F6"
+        CntFP.mcntFPstrB_NAME(F新規) = "新規"
+        CntFP.mcntFPcolBColor(F新規) = gcolB新規
+        CntFP.mcntFPcolFColor(F新規) = gcolF新規
 
-        CntFP.mcntFPintF_FUNC(7) = True
-        CntFP.mcntFPstrL_NAME(7) = "F7"
-        CntFP.mcntFPstrB_NAME(7) = "変更"
-        CntFP.mcntFPcolBColor(7) = gcolB変更
-        CntFP.mcntFPcolFColor(7) = gcolF変更
+        CntFP.mcntFPintF_FUNC(F変更) = True
+        CntFP.mcntFPstrL_NAME(F変更) = "F7"
+        CntFP.mcntFPstrB_NAME(F変更) = "変更"
+        CntFP.mcntFPcolBColor(F変更) = gcolB変更
+        CntFP.mcntFPcolFColor(F変更) = gcolF変更
 
-        CntFP.mcntFPintF_FUNC(8) = True
-        CntFP.mcntFPstrL_NAME(8) = "F8"
-        CntFP.mcntFPstrB_NAME(8) = "削除"
-        CntFP.mcntFPcolBColor(8) = gcolB削除
-        CntFP.mcntFPcolFColor(8) = gcolF削除
+        CntFP.mcntFPintF_FUNC(F削除) = True
+        CntFP.mcntFPstrL_NAME(F削除) = "F8"
+        CntFP.mcntFPstrB_NAME(F削除) = "削除"
+        CntFP.mcntFPcolBColor(F削除) = gcolB削除
+        CntFP.mcntFPcolFColor(F削除) = gcolF削除
 
-        CntFP.mcntFPintF_FUNC(9) = False
-        CntFP.mcntFPstrL_NAME(9) = "F9"
-        CntFP.mcntFPstrB_NAME(9) = "出力"
-        CntFP.mcntFPcolBColor(9) = gcolB印字
-        CntFP.mcntFPcolFColor(9) = gcolF印字
+        CntFP.mcntFPintF_FUNC(F出力) = False
+        CntFP.mcntFPstrL_NAME(F出力) = "F9"
+        CntFP.mcntFPstrB_NAME(F出力) = "出力"
+        CntFP.mcntFPcolBColor(F出力) = gcolB印字
+        CntFP.mcntFPcolFColor(F出力) = gcolF印字
 
         CntFP.mcntFPintF_FUNC(F検索) = False
         CntFP.mcntFPstrL_NAME(F検索) = "F11"
@@ -216,7 +216,7 @@ Partial Public Class mFrmH1201MT
         ' Seeded here because sub処理区分画面設定 ends by focusing mconCONTROL, which must not be Nothing
         ' before any Leave has run.
         mconCONTROL = txt会社番号                      'BackUpする visual 付属がIF側から始まっているので
-        mint処理区分 = 0
+        mint処理区分 = フリー
         Call sub処理区分画面設定()
 
         'Xml定義取り込み
@@ -419,13 +419,13 @@ Partial Public Class mFrmH1201MT
         txt複数税率.Text = ""
         txt法人番号.Text = ""
 
-        Fkey(1) = True
-        Fkey(3) = True
-        Fkey(5) = True
-        Fkey(6) = True
-        Fkey(7) = True
-        Fkey(8) = True
-        Fkey(9) = False
+        Fkey(F終了) = True
+        Fkey(F中止) = True
+        Fkey(Fフリー) = True
+        Fkey(F新規) = True
+        Fkey(F変更) = True
+        Fkey(F削除) = True
+        Fkey(F出力) = False
         Fkey(F検索) = False
         Fkey(F実行) = False
         Fkey(F担当) = True
@@ -436,7 +436,7 @@ Partial Public Class mFrmH1201MT
 
         ' Only modes 0 to 2 (free, new, change) are taken from the settings. A value of 3 or more
         ' leaves the current mode as it is.
-        If gintIniメンテMode < 3 Then
+        If gintIniメンテMode < 削除 Then
             mint処理区分 = gintIniメンテMode              'TenpoMeisaiMente制御無しのため
             Call sub処理区分画面設定()
         End If
@@ -471,7 +471,7 @@ Partial Public Class mFrmH1201MT
 
         ' KeyCode 112 to 135 are F1 to F24, so subtracting 111 gives the key number: F1 (112)
         ' becomes 1 and F12 (123) becomes 12.
-        If e.KeyCode >= 112 And e.KeyCode <= 135 Then   'F1～F24
+        If e.KeyCode >= Keys.F1 And e.KeyCode <= Keys.F24 Then   'F1～F24
             Call CntFP.cntFkey_Down_Chk(e.KeyCode - 111)
             Exit Sub
         End If
@@ -532,24 +532,24 @@ Partial Public Class mFrmH1201MT
         '   備考      :
         '-------------------------------------------------------------------------------
 
-        If e = 1 Then                                       'F1終了
+        If e = F終了 Then                                       'F1終了
             Call subResetErr()
             Me.Close()
-        ElseIf e = 3 Then                                   'F3中止
+        ElseIf e = F中止 Then                                   'F3中止
             Call subResetErr()
             Call sub画面初期化()
-        ElseIf e = 5 Then                                   'F5フリー
-            mint処理区分 = 0
+        ElseIf e = Fフリー Then                                   'F5フリー
+            mint処理区分 = フリー
             Call sub処理区分画面設定()
 
-        ElseIf e = 6 Then                                   'F6新規
-            mint処理区分 = 1
+        ElseIf e = F新規 Then                                   'F6新規
+            mint処理区分 = 新規
             Call sub処理区分画面設定()
-        ElseIf e = 7 Then                                   'F7変更
-            mint処理区分 = 2
+        ElseIf e = F変更 Then                                   'F7変更
+            mint処理区分 = 変更
             Call sub処理区分画面設定()
-        ElseIf e = 8 Then                                   'F8削除
-            mint処理区分 = 3
+        ElseIf e = F削除 Then                                   'F8削除
+            mint処理区分 = 削除
             Call sub処理区分画面設定()
         ElseIf e = F検索 Then                   'F11検索
         ElseIf e = F実行 Then                               'F12実行
@@ -608,25 +608,25 @@ Partial Public Class mFrmH1201MT
         '-------------------------------------------------------------------------------
         Select Case mint処理区分
 
-            Case 0
+            Case フリー
                 '----処理区分がフリーの場合
                 BackColor = gcolBフリー
                 lbl処理区分.ForeColor = gcolFフリー
                 lbl処理区分.Text = gstrフリー処理
-            Case 1
+            Case 新規
                 '----処理区分が新規の場合
                 BackColor = gcolB新規
                 lbl処理区分.Text = gstr新規処理
                 lbl処理区分.ForeColor = gcolF新規
                 lbl処理区分.Text = gstr新規処理
-            Case 2
+            Case 変更
                 '----処理区分が変更の場合
                 BackColor = gcolB変更
                 lbl処理区分.Text = gstr新規処理
                 lbl処理区分.ForeColor = gcolF変更
                 lbl処理区分.Text = gstr変更処理
 
-            Case 3
+            Case 削除
                 '----処理区分が削除の場合
                 BackColor = gcolB削除
                 lbl処理区分.Text = gstr新規処理
