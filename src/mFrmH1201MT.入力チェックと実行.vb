@@ -37,7 +37,7 @@ Partial Public Class mFrmH1201MT
     '-- チェックメイン ----------------------------------------------------------------------
     Private Sub subtxt会社_LostFocus_sub()
         Dim strMessage As String    'メッセージ内容
-        Dim mintKaisya_Chk As Integer
+        Dim intKaisya_Chk As Integer
         strMessage = "　新規登録になります。" & vbCrLf & _
                         "  処理を続行していいいですか？" & vbCrLf & _
                         vbCrLf & _
@@ -59,15 +59,15 @@ Partial Public Class mFrmH1201MT
 
                 ' Only the first five characters are taken and converted implicitly, so "00012"
                 ' becomes 12, and non-numeric text throws instead of returning an error.
-                mintKaisya_Chk = Mid(txt会社番号.Text, 1, 5) '-- 数値変換
+                intKaisya_Chk = Mid(txt会社番号.Text, 1, 5) '-- 数値変換
 
                 ' The shared array is replaced with a single element that carries the key. The
                 ' display and the later save both work through element 0.
                 gobjSystm.mudtSYSTM = New clsSYSTM.mclsSYSTM.Data(0) {}
 
-                gobjSystm.mudtSYSTM(0).mintKAISYA = mintKaisya_Chk
+                gobjSystm.mudtSYSTM(0).mintKAISYA = intKaisya_Chk
                 If gobjSystm.fncシステム_get Then
-                    sub会社番号判定_Get(mintKaisya_Chk)
+                    sub会社番号判定_Get(intKaisya_Chk)
                 Else
 
                     ' No is the default button, so pressing Enter does not start a new record.
@@ -80,7 +80,7 @@ Partial Public Class mFrmH1201MT
                             End
                         Case System.Windows.Forms.DialogResult.Yes
                     End Select
-                    sub会社番号判定_Noget(mintKaisya_Chk)
+                    sub会社番号判定_Noget(intKaisya_Chk)
                 End If
 
             End If
@@ -393,11 +393,11 @@ Partial Public Class mFrmH1201MT
 #Region "郵便番号取得処理"
 
     Private Sub subZIPMF_Get()
-        Dim lngZipNo As Integer
+        Dim intZipNo As Integer
         Dim blnValue As Boolean
 
 
-        lngZipNo = 0
+        intZipNo = 0
         mblnERR_On = False     '正常にチェック完了
 
         ' A blank entry or a lone hyphen is stored as 0 and looked up as code 0.
@@ -406,12 +406,12 @@ Partial Public Class mFrmH1201MT
         Else
             ' The hyphen is removed before the implicit conversion, so "123-4567" becomes 1234567,
             ' which fits in Integer.
-            lngZipNo = Replace(Trim(txt郵便番号.Text), "-", "") '-- 数値変換
+            intZipNo = Replace(Trim(txt郵便番号.Text), "-", "") '-- 数値変換
         End If
 
         gobjZipmf.mudtZIPMF = New clsZIPMF.mclsZIPMF.Data(0) {}
 
-        gobjZipmf.mudtZIPMF(0).mintCD = lngZipNo
+        gobjZipmf.mudtZIPMF(0).mintCD = intZipNo
         blnValue = gobjZipmf.fnc郵便番号_get
 
         '-- サブルーチン --

@@ -219,10 +219,8 @@ Partial Public Class mFrmH1201MT
         End If
 
         Dim strZIPCD As String
-        Dim stZIPCD As String
 
         strZIPCD = txt郵便番号.Text.Replace("-", "")
-        stZIPCD = txt郵便番号.Text
 
         ' In VB an empty string equals Nothing, so an empty box is left as it is instead of
         ' becoming "-".

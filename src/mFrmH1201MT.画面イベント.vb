@@ -314,7 +314,7 @@ Partial Public Class mFrmH1201MT
                 NnsTxt.Text = 0
                 intTag枝番 = 0
             End If
-            intTag追加 = CType(DirectCast(sender, NnsTextBox.NnsTextBox).Tag, Integer)
+            intTag追加 = CType(NnsTxt.Tag, Integer)
             ' The item table decides which check runs; only 10 (closing day) has one in sub入力制限.
             intTag枝番 = mudt項目Data(intTag追加).mintTag
 
@@ -325,7 +325,7 @@ Partial Public Class mFrmH1201MT
 
         ' The cancel flag lasts for one Leave only, so the next field leave is checked again.
         mblnChk_Cancel = False
-        intTab位置 = CType(DirectCast(sender, NnsTextBox.NnsTextBox).TabIndex, Integer)
+        intTab位置 = NnsTxt.TabIndex
         mconCONTROL = Me.ActiveControl
 
         '最終項目
@@ -342,10 +342,7 @@ Partial Public Class mFrmH1201MT
     End Sub
 
     Private Sub sub入力制限(ByVal NnsTxt As NnsTextBox.NnsTextBox, ByVal intNo As Integer)
-        Dim intSelectNo As Integer
-
-        intSelectNo = intNo
-        Select Case intSelectNo
+        Select Case intNo
             Case 10
                 ' And binds tighter than Or, so this accepts 1 to 28 or exactly 99; for example 28
                 ' and 99 pass while 0 and 29 fail. The flag set here is what blocks F12.
